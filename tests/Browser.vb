@@ -1,6 +1,10 @@
 Imports System.Net
 Imports System.Net.Http
 Imports System.Text.RegularExpressions
+Imports Xunit
+
+' The tests share the site and its database: one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' Drives the running site as a browser does: GET the page, then post it back with its hidden fields, the form's
@@ -32,6 +36,12 @@ Public Class Browser
         Return Receive(_client.PostAsync(PagePath, New FormUrlEncodedContent(form)).Result)
     End Function
 
+    ''' <summary>Clicks the link or menu item that shows the text (its given occurrence): posts back what its __doPostBack names.</summary>
+    Public Function Click(linkText As String, Optional occurrence As Integer = 0) As Browser
+        Dim link = Regex.Matches(Text, "__doPostBack\('([^']*)','([^']*)'\)[^<>]*>(?:<[^>]*>)*" & Regex.Escape(linkText) & "<")(occurrence)
+        Return PostBack(link.Groups(1).Value, link.Groups(2).Value)
+    End Function
+
     Private Function Receive(answer As HttpResponseMessage) As Browser
         Response = answer
         Html = answer.Content.ReadAsStringAsync().Result
@@ -42,6 +52,23 @@ Public Class Browser
     Public ReadOnly Property Text As String
         Get
             Return WebUtility.HtmlDecode(Html)
+        End Get
+    End Property
+
+    ''' <summary>The grid's rows, each as its cells' texts; an image stands as its address.</summary>
+    Public ReadOnly Property Rows As String()()
+        Get
+            Dim body = Regex.Match(Text, "<tbody>(.*?)</tbody>", RegexOptions.Singleline).Groups(1).Value
+            Return Regex.Matches(body, "<tr>(.*?)</tr>", RegexOptions.Singleline).Select(
+                Function(row) Regex.Matches(row.Groups(1).Value, "<td[^>]*>(.*?)</td>", RegexOptions.Singleline).Select(
+                    Function(cell) Regex.Replace(Regex.Replace(cell.Groups(1).Value, "<img [^>]*src=""([^""]*)""[^>]*>|<[^>]+>", " $1 "), "\s+", " ").Trim()).ToArray()).ToArray()
+        End Get
+    End Property
+
+    ''' <summary>The Script Name column of the rows.</summary>
+    Public ReadOnly Property Names As String()
+        Get
+            Return Regex.Matches(Text, "class=""GridHyperlink""[^>]*>([^<]*)<").Select(Function(name) name.Groups(1).Value).ToArray()
         End Get
     End Property
 End Class
