@@ -28,6 +28,49 @@ Partial Class admin_powershellscripts_resets_default
         RadGrid1.Rebind()
     End Sub
 
+    Protected Sub RadGrid1_ItemCommand(sender As Object, e As GridCommandEventArgs) Handles RadGrid1.ItemCommand
+        If e.CommandName = "EditScript" Then
+            Dim values = e.CommandArgument.ToString().Split("¿"c)
+            OpenSettings(values(0), values(1))
+        End If
+    End Sub
+
+    ''' <summary>The script's settings page, in this folder.</summary>
+    Private Sub OpenSettings(scriptID As Object, inbuilt As Object)
+        Response.Redirect(String.Format("edit.aspx?ScriptID={0}&Inbuilt={1}", scriptID, inbuilt))
+    End Sub
+
+    ''' <summary>The row menu of a script: the row that holds the menu keys the script.</summary>
     Protected Sub RadMenu1_ItemClick(sender As Object, e As RadMenuEventArgs)
+        Dim row = CType(CType(sender, RadMenu).NamingContainer, GridDataItem)
+        Dim scriptID As New SqlParameter("@ScriptID", row.GetDataKeyValue("ScriptID"))
+        Select Case e.Item.Text
+            Case "Delete"
+                Execute("DELETE FROM ResetScripts WHERE ScriptID = @ScriptID", scriptID)
+                RadGrid1.Rebind()
+            Case "Edit Script Settings"
+                OpenSettings(scriptID.Value, row.GetDataKeyValue("Inbuilt"))
+            Case "Restore Default Script"
+                Execute("UPDATE ResetScripts SET ScriptBody = DefaultScriptBody, UpdatedBy = @UpdatedBy, LastUpdated = @LastUpdated " &
+                        "WHERE ScriptID = @ScriptID AND Inbuilt = 1 AND DefaultScriptBody IS NOT NULL",
+                        scriptID, New SqlParameter("@UpdatedBy", User.Identity.Name), New SqlParameter("@LastUpdated", DateTime.Now))
+                RadGrid1.Rebind()
+            Case "Test Script Manually"
+                Response.Redirect("test.aspx?ScriptID=" & scriptID.Value)
+        End Select
+    End Sub
+
+    Protected Sub ReturnButton_Click(sender As Object, e As EventArgs) Handles ReturnButton.Click
+        Response.Redirect("~/admin/powershellscripts/default.aspx")
+    End Sub
+
+    Protected Sub AddButton_Click(sender As Object, e As EventArgs) Handles AddButton.Click
+        Response.Redirect("edit.aspx")
+    End Sub
+
+    ''' <summary>Shows the ScriptID column if hidden, hides it if shown; the grid keeps it so.</summary>
+    Protected Sub ToggleAPIIDsButton_Click(sender As Object, e As EventArgs) Handles ToggleAPIIDsButton.Click
+        Dim column = RadGrid1.MasterTableView.GetColumn("ScriptID")
+        column.Visible = Not column.Visible
     End Sub
 End Class

@@ -25,6 +25,10 @@ Public Module Scripts
         Next
     End Sub
 
+    Public Function IdOf(name As String) As Integer
+        Return CInt(Query("SELECT ScriptID FROM ResetScripts WHERE ScriptName = @Name", New SqlParameter("@Name", name)).Rows(0)(0))
+    End Function
+
     ''' <summary>Scripts "Script 01", "Script 02" ... up to count.</summary>
     Public Sub Reset(count As Integer)
         Reset(Enumerable.Range(1, count).Select(Function(number) "Script " & number.ToString("00")).ToArray())
