@@ -17,6 +17,17 @@ Partial Class admin_powershellscripts_resets_default
         End Using
     End Function
 
+    ''' <summary>Applies the grid layout saved for the signed-in user on this page when the page first opens.</summary>
+    Protected Sub Page_Load(sender As Object, e As EventArgs) Handles Me.Load
+        If IsPostBack Then Return
+        Dim layout = Execute("SELECT PageSize, AllowPaging, SortExpression FROM GridLayouts WHERE UserName = @UserName AND PagePath = @PagePath",
+                             New SqlParameter("@UserName", User.Identity.Name), New SqlParameter("@PagePath", AppRelativeVirtualPath))
+        If layout.Rows.Count = 0 Then Return
+        RadGrid1.PageSize = layout.Rows(0)("PageSize")
+        RadGrid1.AllowPaging = layout.Rows(0)("AllowPaging")
+        If layout.Rows(0)("SortExpression") <> "" Then RadGrid1.MasterTableView.SortExpressions.AddSortExpression(layout.Rows(0)("SortExpression"))
+    End Sub
+
     Protected Sub RadGrid1_NeedDataSource(sender As Object, e As GridNeedDataSourceEventArgs) Handles RadGrid1.NeedDataSource
         Dim sql = "SELECT ScriptID, ScriptName, ScriptDescription, Author, UpdatedBy, LastUpdated, UsageCount, Inbuilt FROM ResetScripts"
         If ShowScripts.SelectedValue = "InbuitScripts" Then sql &= " WHERE Inbuilt = 1"
@@ -58,6 +69,28 @@ Partial Class admin_powershellscripts_resets_default
             Case "Test Script Manually"
                 Response.Redirect("test.aspx?ScriptID=" & scriptID.Value)
         End Select
+    End Sub
+
+    ''' <summary>The layout box: a page size (paging on), 0 for all records (paging off), or Save the layout.</summary>
+    Protected Sub GridActionsComboBox_SelectedIndexChanged(sender As Object, e As RadComboBoxSelectedIndexChangedEventArgs) Handles GridActionsComboBox.SelectedIndexChanged
+        Select Case e.Value
+            Case "Save"
+                Execute("DELETE FROM GridLayouts WHERE UserName = @UserName AND PagePath = @PagePath; " &
+                        "INSERT INTO GridLayouts (UserName, PagePath, PageSize, AllowPaging, SortExpression) VALUES (@UserName, @PagePath, @PageSize, @AllowPaging, @SortExpression)",
+                        New SqlParameter("@UserName", User.Identity.Name), New SqlParameter("@PagePath", AppRelativeVirtualPath),
+                        New SqlParameter("@PageSize", RadGrid1.PageSize), New SqlParameter("@AllowPaging", RadGrid1.AllowPaging),
+                        New SqlParameter("@SortExpression", RadGrid1.MasterTableView.SortExpressions.GetSortString()))
+            Case "0"
+                RadGrid1.AllowPaging = False
+            Case Else
+                RadGrid1.PageSize = CInt(e.Value)
+                RadGrid1.AllowPaging = True
+        End Select
+        If e.Value <> "Save" Then
+            RadGrid1.CurrentPageIndex = 0
+            RadGrid1.Rebind()
+        End If
+        GridActionsComboBox.SelectedIndex = 0
     End Sub
 
     Protected Sub ReturnButton_Click(sender As Object, e As EventArgs) Handles ReturnButton.Click

@@ -13,9 +13,12 @@ Public Module Scripts
         End Using
     End Function
 
-    ''' <summary>Replaces the scripts with these, by name; every third one (the first, the fourth ...) is inbuilt.</summary>
+    ''' <summary>
+    ''' Replaces the scripts with these, by name; every third one (the first, the fourth ...) is inbuilt. Saved grid
+    ''' layouts go too.
+    ''' </summary>
     Public Sub Reset(ParamArray names As String())
-        Query("DELETE FROM ResetScripts")
+        Query("DELETE FROM GridLayouts; DELETE FROM ResetScripts")
         For index = 0 To names.Length - 1
             Query("INSERT INTO ResetScripts (ScriptName, ScriptDescription, Author, UpdatedBy, LastUpdated, UsageCount, Inbuilt, ScriptBody, DefaultScriptBody) " &
                   "VALUES (@Name, @Description, @Author, 'admin', @LastUpdated, @UsageCount, @Inbuilt, 'changed', 'default')",

@@ -11,3 +11,13 @@ CREATE TABLE ResetScripts (
     ScriptBody NVARCHAR(4000) NULL,
     DefaultScriptBody NVARCHAR(4000) NULL
 );
+
+-- Each user's saved grid layout of a page: page size, paging and sort.
+CREATE TABLE GridLayouts (
+    UserName NVARCHAR(100) NOT NULL,
+    PagePath NVARCHAR(200) NOT NULL,
+    PageSize INT NOT NULL,
+    AllowPaging BIT NOT NULL,
+    SortExpression NVARCHAR(200) NOT NULL,
+    PRIMARY KEY (UserName, PagePath)
+);
