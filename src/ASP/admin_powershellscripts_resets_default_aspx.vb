@@ -29,7 +29,7 @@ Namespace ASP
             End Get
         End Property
 
-        Private Function __BuildControl__control2() As HtmlLink
+        Private Function __BuildControlStyleSheetLink() As HtmlLink
             Dim link As New HtmlLink()
             link.Href = "~/App_Themes/stylesheet-8000.css"
             CType(link, IAttributeAccessor).SetAttribute("rel", "stylesheet")
@@ -37,7 +37,7 @@ Namespace ASP
             Return link
         End Function
 
-        Private Function __BuildControl__control3() As HtmlLink
+        Private Function __BuildControlMenuStyleSheetLink() As HtmlLink
             Dim link As New HtmlLink()
             link.Href = "~/App_Themes/Menu.Metro.css"
             CType(link, IAttributeAccessor).SetAttribute("rel", "stylesheet")
@@ -45,7 +45,7 @@ Namespace ASP
             Return link
         End Function
 
-        Private Function __BuildControl__control4() As HtmlTitle
+        Private Function __BuildControlTitle() As HtmlTitle
             Dim title As New HtmlTitle()
             Return title
         End Function
@@ -57,13 +57,13 @@ Namespace ASP
             Return lit
         End Function
 
-        Private Function __BuildControl__control5() As Telerik.Web.UI.RadCodeBlock
+        Private Function __BuildControlSkinStyleBlock() As Telerik.Web.UI.RadCodeBlock
             Dim block As New Telerik.Web.UI.RadCodeBlock()
-            block.SetRenderMethodDelegate(New RenderMethod(AddressOf __Render__control5))
+            block.SetRenderMethodDelegate(New RenderMethod(AddressOf __RenderSkinStyleBlock))
             Return block
         End Function
 
-        Private Sub __Render__control5(writer As HtmlTextWriter, parameterContainer As Control)
+        Private Sub __RenderSkinStyleBlock(writer As HtmlTextWriter, parameterContainer As Control)
             Me.WriteUTF8ResourceString(writer, 0, 349, True)
             writer.Write(Telerik.Web.SkinRegistrar.GetWebResourceUrl(Me.Page, GetType(Telerik.Web.UI.RadGrid), "Telerik.Web.UI.Skins.Metro.Common.radActionsSprite.png"))
             Me.WriteUTF8ResourceString(writer, 349, 440, True)
@@ -82,21 +82,21 @@ Namespace ASP
             Dim head As New HtmlHead("head")
             Head1 = head
             head.ID = "Head1"
-            Dim styleLink As HtmlLink = __BuildControl__control2()
+            Dim styleLink As HtmlLink = __BuildControlStyleSheetLink()
             Dim menuLink As HtmlLink
             Dim title As HtmlTitle
             Dim lit As Literal
             Dim renderBlock, codeBlock As Telerik.Web.UI.RadCodeBlock
             Dim parser As IParserAccessor = head
             parser.AddParsedSubObject(styleLink)
-            menuLink = __BuildControl__control3()
+            menuLink = __BuildControlMenuStyleSheetLink()
             parser.AddParsedSubObject(menuLink)
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "<script type=""text/javascript"" src=""/App_JScript/jquery-1.9.1.min.js""></script>" & vbCrLf & "<script type=""text/javascript"" src=""/App_JScript/cs_library-8000.min.js""></script>" & vbCrLf))
-            title = __BuildControl__control4()
+            title = __BuildControlTitle()
             parser.AddParsedSubObject(title)
             lit = __BuildControllitHead()
             parser.AddParsedSubObject(lit)
-            renderBlock = __BuildControl__control5()
+            renderBlock = __BuildControlSkinStyleBlock()
             parser.AddParsedSubObject(renderBlock)
             codeBlock = __BuildControlRadCodeBlock1()
             parser.AddParsedSubObject(codeBlock)
@@ -111,26 +111,26 @@ Namespace ASP
             Return manager
         End Function
 
-        Private Function __BuildControl__control9() As Telerik.Web.UI.AjaxUpdatedControl
+        Private Function __BuildControlGridUpdatedControl() As Telerik.Web.UI.AjaxUpdatedControl
             Dim updated As New Telerik.Web.UI.AjaxUpdatedControl()
             updated.ControlID = "RadGrid1"
             Return updated
         End Function
 
-        Private Sub __BuildControl__control8(collection As Telerik.Web.UI.AjaxUpdatedControlsCollection)
-            Dim updated As Telerik.Web.UI.AjaxUpdatedControl = __BuildControl__control9()
+        Private Sub __BuildControlGridUpdatedControls(collection As Telerik.Web.UI.AjaxUpdatedControlsCollection)
+            Dim updated As Telerik.Web.UI.AjaxUpdatedControl = __BuildControlGridUpdatedControl()
             collection.Add(updated)
         End Sub
 
-        Private Function __BuildControl__control7() As Telerik.Web.UI.AjaxSetting
+        Private Function __BuildControlGridAjaxSetting() As Telerik.Web.UI.AjaxSetting
             Dim setting As New Telerik.Web.UI.AjaxSetting()
             setting.AjaxControlID = "RadGrid1"
-            __BuildControl__control8(setting.UpdatedControls)
+            __BuildControlGridUpdatedControls(setting.UpdatedControls)
             Return setting
         End Function
 
-        Private Sub __BuildControl__control6(collection As Telerik.Web.UI.AjaxSettingsCollection)
-            Dim setting As Telerik.Web.UI.AjaxSetting = __BuildControl__control7()
+        Private Sub __BuildControlAjaxSettings(collection As Telerik.Web.UI.AjaxSettingsCollection)
+            Dim setting As Telerik.Web.UI.AjaxSetting = __BuildControlGridAjaxSetting()
             collection.Add(setting)
         End Sub
 
@@ -140,7 +140,7 @@ Namespace ASP
             manager.ApplyStyleSheetSkin(Me)
             manager.ID = "RadAjaxManager1"
             CType(manager, IAttributeAccessor).SetAttribute("AsyncPostBackTimeout", "3600")
-            __BuildControl__control6(manager.AjaxSettings)
+            __BuildControlAjaxSettings(manager.AjaxSettings)
             Return manager
         End Function
 
@@ -154,7 +154,7 @@ Namespace ASP
             Return img
         End Function
 
-        Private Function __BuildControl__control11() As ListItem
+        Private Function __BuildControlShowAllScriptsItem() As ListItem
             Dim item As New ListItem()
             item.Value = "ShowAllScripts"
             item.Selected = True
@@ -162,17 +162,17 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control12() As ListItem
+        Private Function __BuildControlInbuiltScriptsItem() As ListItem
             Dim item As New ListItem()
             item.Value = "InbuitScripts"
             item.Text = "Show only Inbuilt Scripts"
             Return item
         End Function
 
-        Private Sub __BuildControl__control10(collection As ListItemCollection)
-            Dim allItem As ListItem = __BuildControl__control11()
+        Private Sub __BuildControlShowScriptsItems(collection As ListItemCollection)
+            Dim allItem As ListItem = __BuildControlShowAllScriptsItem()
             collection.Add(allItem)
-            Dim inbuiltItem As ListItem = __BuildControl__control12()
+            Dim inbuiltItem As ListItem = __BuildControlInbuiltScriptsItem()
             collection.Add(inbuiltItem)
         End Sub
 
@@ -184,11 +184,11 @@ Namespace ASP
             list.RepeatDirection = RepeatDirection.Horizontal
             list.AutoPostBack = True
             CType(list, IAttributeAccessor).SetAttribute("style", "float: left;")
-            __BuildControl__control10(list.Items)
+            __BuildControlShowScriptsItems(list.Items)
             Return list
         End Function
 
-        Private Function __BuildControl__control21() As Telerik.Web.UI.RadMenuItem
+        Private Function __BuildControlDeleteItem() As Telerik.Web.UI.RadMenuItem
             Dim item As New Telerik.Web.UI.RadMenuItem()
             item.ApplyStyleSheetSkin(Me)
             item.FocusedCssClass = "BaseColor"
@@ -198,7 +198,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control22() As Telerik.Web.UI.RadMenuItem
+        Private Function __BuildControlEditSettingsItem() As Telerik.Web.UI.RadMenuItem
             Dim item As New Telerik.Web.UI.RadMenuItem()
             item.ApplyStyleSheetSkin(Me)
             item.FocusedCssClass = "BaseColor"
@@ -208,7 +208,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control23() As Telerik.Web.UI.RadMenuItem
+        Private Function __BuildControlRestoreDefaultItem() As Telerik.Web.UI.RadMenuItem
             Dim item As New Telerik.Web.UI.RadMenuItem()
             item.ApplyStyleSheetSkin(Me)
             item.FocusedCssClass = "BaseColor"
@@ -218,7 +218,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control24() As Telerik.Web.UI.RadMenuItem
+        Private Function __BuildControlTestScriptItem() As Telerik.Web.UI.RadMenuItem
             Dim item As New Telerik.Web.UI.RadMenuItem()
             item.ApplyStyleSheetSkin(Me)
             item.FocusedCssClass = "BaseColor"
@@ -228,18 +228,18 @@ Namespace ASP
             Return item
         End Function
 
-        Private Sub __BuildControl__control20(collection As Telerik.Web.UI.RadMenuItemCollection)
-            Dim deleteItem As Telerik.Web.UI.RadMenuItem = __BuildControl__control21()
+        Private Sub __BuildControlRootMenuItems(collection As Telerik.Web.UI.RadMenuItemCollection)
+            Dim deleteItem As Telerik.Web.UI.RadMenuItem = __BuildControlDeleteItem()
             collection.Add(deleteItem)
-            Dim editItem As Telerik.Web.UI.RadMenuItem = __BuildControl__control22()
+            Dim editItem As Telerik.Web.UI.RadMenuItem = __BuildControlEditSettingsItem()
             collection.Add(editItem)
-            Dim restoreItem As Telerik.Web.UI.RadMenuItem = __BuildControl__control23()
+            Dim restoreItem As Telerik.Web.UI.RadMenuItem = __BuildControlRestoreDefaultItem()
             collection.Add(restoreItem)
-            Dim testItem As Telerik.Web.UI.RadMenuItem = __BuildControl__control24()
+            Dim testItem As Telerik.Web.UI.RadMenuItem = __BuildControlTestScriptItem()
             collection.Add(testItem)
         End Sub
 
-        Private Function __BuildControl__control19() As Telerik.Web.UI.RadMenuItem
+        Private Function __BuildControlRootMenuItem() As Telerik.Web.UI.RadMenuItem
             Dim item As New Telerik.Web.UI.RadMenuItem()
             item.ApplyStyleSheetSkin(Me)
             item.GroupSettings.OffsetY = 2
@@ -250,16 +250,16 @@ Namespace ASP
             item.HoveredImageUrl = "~/images/action3_hover.png"
             item.ExpandedImageUrl = "~/images/action3_expanded.png"
             item.Value = "RootMenu"
-            __BuildControl__control20(item.Items)
+            __BuildControlRootMenuItems(item.Items)
             Return item
         End Function
 
-        Private Sub __BuildControl__control18(collection As Telerik.Web.UI.RadMenuItemCollection)
-            Dim item As Telerik.Web.UI.RadMenuItem = __BuildControl__control19()
+        Private Sub __BuildControlRadMenu1Items(collection As Telerik.Web.UI.RadMenuItemCollection)
+            Dim item As Telerik.Web.UI.RadMenuItem = __BuildControlRootMenuItem()
             collection.Add(item)
         End Sub
 
-        Private Function __BuildControl__control17() As Telerik.Web.UI.RadMenu
+        Private Function __BuildControlRadMenu1() As Telerik.Web.UI.RadMenu
             Dim menu As New Telerik.Web.UI.RadMenu()
             menu.TemplateControl = Me
             menu.ApplyStyleSheetSkin(Me)
@@ -273,23 +273,23 @@ Namespace ASP
             menu.ClickToOpen = True
             menu.ExpandAnimation.Duration = 1
             menu.CollapseAnimation.Duration = 1
-            __BuildControl__control18(menu.Items)
+            __BuildControlRadMenu1Items(menu.Items)
             AddHandler menu.ItemClick, AddressOf RadMenu1_ItemClick
             Return menu
         End Function
 
-        Private Sub __BuildControl__control16(container As Control)
+        Private Sub __BuildControlActionsTemplate(container As Control)
             Dim menu As Telerik.Web.UI.RadMenu
             Dim parser As IParserAccessor = container
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        "))
-            menu = __BuildControl__control17()
+            menu = __BuildControlRadMenu1()
             parser.AddParsedSubObject(menu)
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
         End Sub
 
-        Private Function __BuildControl__control15() As Telerik.Web.UI.GridTemplateColumn
+        Private Function __BuildControlActionsColumn() As Telerik.Web.UI.GridTemplateColumn
             Dim column As New Telerik.Web.UI.GridTemplateColumn()
-            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control16), Nothing)
+            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlActionsTemplate), Nothing)
             column.UniqueName = "ActionsColumn"
             column.HeaderText = "Actions"
             column.AllowFiltering = False
@@ -300,33 +300,33 @@ Namespace ASP
             Return column
         End Function
 
-        Private Function __BuildControl__control27() As DataBoundLiteralControl
+        Private Function __BuildControlScriptIDLiteral() As DataBoundLiteralControl
             Dim lit As New DataBoundLiteralControl(1, 1)
             lit.TemplateControl = Me
             lit.SetStaticString(0, vbCrLf & "            ")
-            AddHandler lit.DataBinding, AddressOf __DataBind__control27
+            AddHandler lit.DataBinding, AddressOf __DataBindScriptIDLiteral
             Return lit
         End Function
 
-        Public Sub __DataBind__control27(sender As Object, e As EventArgs)
+        Public Sub __DataBindScriptIDLiteral(sender As Object, e As EventArgs)
             Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
             target.SetDataBoundString(0, Convert.ToString(Me.Eval("ScriptID"), CultureInfo.CurrentCulture))
         End Sub
 
-        Private Sub __BuildControl__control26(container As Control)
-            Dim lit As DataBoundLiteralControl = __BuildControl__control27()
+        Private Sub __BuildControlScriptIDTemplate(container As Control)
+            Dim lit As DataBoundLiteralControl = __BuildControlScriptIDLiteral()
             Dim parser As IParserAccessor = container
             parser.AddParsedSubObject(lit)
         End Sub
 
-        Private Sub __BuildControl__control28(style As TableItemStyle)
+        Private Sub __BuildControlScriptIDItemStyle(style As TableItemStyle)
         End Sub
 
-        Private Function __BuildControl__control25() As Telerik.Web.UI.GridTemplateColumn
+        Private Function __BuildControlScriptIDColumn() As Telerik.Web.UI.GridTemplateColumn
             Dim column As New Telerik.Web.UI.GridTemplateColumn()
-            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control26), Nothing)
+            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlScriptIDTemplate), Nothing)
             column.DataField = "ScriptID"
             column.UniqueName = "ScriptID"
             column.SortExpression = "ScriptID"
@@ -339,11 +339,11 @@ Namespace ASP
             column.ItemStyle.Width = New Unit(100.0, UnitType.Pixel)
             column.ItemStyle.ForeColor = System.Drawing.Color.FromArgb(255, 51, 51)
             column.Visible = False
-            __BuildControl__control28(column.ItemStyle)
+            __BuildControlScriptIDItemStyle(column.ItemStyle)
             Return column
         End Function
 
-        Private Function __BuildControl__control31() As Image
+        Private Function __BuildControlScriptImage() As Image
             Dim img As New Image()
             img.TemplateControl = Me
             img.ApplyStyleSheetSkin(Me)
@@ -354,56 +354,56 @@ Namespace ASP
             Return img
         End Function
 
-        Private Function __BuildControl__control33() As DataBoundLiteralControl
+        Private Function __BuildControlScriptNameLiteral() As DataBoundLiteralControl
             Dim lit As New DataBoundLiteralControl(1, 1)
-            AddHandler lit.DataBinding, AddressOf __DataBind__control33
+            AddHandler lit.DataBinding, AddressOf __DataBindScriptNameLiteral
             Return lit
         End Function
 
-        Public Sub __DataBind__control33(sender As Object, e As EventArgs)
+        Public Sub __DataBindScriptNameLiteral(sender As Object, e As EventArgs)
             Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
             target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("ScriptName")), CultureInfo.CurrentCulture))
         End Sub
 
-        Private Function __BuildControl__control32() As LinkButton
+        Private Function __BuildControlLinkButton1() As LinkButton
             Dim button As New LinkButton()
             button.TemplateControl = Me
             button.ApplyStyleSheetSkin(Me)
             button.ID = "LinkButton1"
             button.CssClass = "GridHyperlink"
             button.CommandName = "EditScript"
-            Dim lit As DataBoundLiteralControl = __BuildControl__control33()
+            Dim lit As DataBoundLiteralControl = __BuildControlScriptNameLiteral()
             Dim parser As IParserAccessor = button
             parser.AddParsedSubObject(lit)
-            AddHandler button.DataBinding, AddressOf __DataBinding__control32
+            AddHandler button.DataBinding, AddressOf __DataBindingLinkButton1
             Return button
         End Function
 
-        Public Sub __DataBinding__control32(sender As Object, e As EventArgs)
+        Public Sub __DataBindingLinkButton1(sender As Object, e As EventArgs)
             Dim container As Telerik.Web.UI.GridItem
             Dim target As LinkButton = CType(sender, LinkButton)
             container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
             target.CommandArgument = Convert.ToString(String.Format("{0}¿{1}", Me.Eval("ScriptID"), Me.Eval("Inbuilt")), CultureInfo.CurrentCulture)
         End Sub
 
-        Private Sub __BuildControl__control30(container As Control)
+        Private Sub __BuildControlScriptNameTemplate(container As Control)
             Dim img As Image
             Dim button As LinkButton
             Dim parser As IParserAccessor = container
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                "))
-            img = __BuildControl__control31()
+            img = __BuildControlScriptImage()
             parser.AddParsedSubObject(img)
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                "))
-            button = __BuildControl__control32()
+            button = __BuildControlLinkButton1()
             parser.AddParsedSubObject(button)
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            "))
         End Sub
 
-        Private Function __BuildControl__control29() As Telerik.Web.UI.GridTemplateColumn
+        Private Function __BuildControlScriptNameColumn() As Telerik.Web.UI.GridTemplateColumn
             Dim column As New Telerik.Web.UI.GridTemplateColumn()
-            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control30), Nothing)
+            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlScriptNameTemplate), Nothing)
             column.UniqueName = "ScriptName"
             column.DataField = "ScriptName"
             column.SortExpression = "ScriptName"
@@ -413,67 +413,67 @@ Namespace ASP
             Return column
         End Function
 
-        Private Function __BuildControl__control36() As DataBoundLiteralControl
+        Private Function __BuildControlDescriptionLiteral() As DataBoundLiteralControl
             Dim lit As New DataBoundLiteralControl(1, 1)
             lit.TemplateControl = Me
-            AddHandler lit.DataBinding, AddressOf __DataBind__control36
+            AddHandler lit.DataBinding, AddressOf __DataBindDescriptionLiteral
             Return lit
         End Function
 
-        Public Sub __DataBind__control36(sender As Object, e As EventArgs)
+        Public Sub __DataBindDescriptionLiteral(sender As Object, e As EventArgs)
             Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
             target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("ScriptDescription")), CultureInfo.CurrentCulture))
         End Sub
 
-        Private Sub __BuildControl__control35(container As Control)
-            Dim lit As DataBoundLiteralControl = __BuildControl__control36()
+        Private Sub __BuildControlDescriptionTemplate(container As Control)
+            Dim lit As DataBoundLiteralControl = __BuildControlDescriptionLiteral()
             Dim parser As IParserAccessor = container
             parser.AddParsedSubObject(lit)
         End Sub
 
-        Private Sub __BuildControl__control37(style As TableItemStyle)
+        Private Sub __BuildControlDescriptionItemStyle(style As TableItemStyle)
         End Sub
 
-        Private Function __BuildControl__control34() As Telerik.Web.UI.GridTemplateColumn
+        Private Function __BuildControlDescriptionColumn() As Telerik.Web.UI.GridTemplateColumn
             Dim column As New Telerik.Web.UI.GridTemplateColumn()
-            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control35), Nothing)
+            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlDescriptionTemplate), Nothing)
             column.DataField = "ScriptDescription"
             column.UniqueName = "ScriptDescription"
             column.SortExpression = "ScriptDescription"
             column.HeaderText = "Description"
             column.DataType = GetType(String)
-            __BuildControl__control37(column.ItemStyle)
+            __BuildControlDescriptionItemStyle(column.ItemStyle)
             Return column
         End Function
 
-        Private Function __BuildControl__control40() As DataBoundLiteralControl
+        Private Function __BuildControlAuthorLiteral() As DataBoundLiteralControl
             Dim lit As New DataBoundLiteralControl(1, 1)
             lit.TemplateControl = Me
-            AddHandler lit.DataBinding, AddressOf __DataBind__control40
+            AddHandler lit.DataBinding, AddressOf __DataBindAuthorLiteral
             Return lit
         End Function
 
-        Public Sub __DataBind__control40(sender As Object, e As EventArgs)
+        Public Sub __DataBindAuthorLiteral(sender As Object, e As EventArgs)
             Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
             target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("Author")), CultureInfo.CurrentCulture))
         End Sub
 
-        Private Sub __BuildControl__control39(container As Control)
-            Dim lit As DataBoundLiteralControl = __BuildControl__control40()
+        Private Sub __BuildControlAuthorTemplate(container As Control)
+            Dim lit As DataBoundLiteralControl = __BuildControlAuthorLiteral()
             Dim parser As IParserAccessor = container
             parser.AddParsedSubObject(lit)
         End Sub
 
-        Private Sub __BuildControl__control41(style As TableItemStyle)
+        Private Sub __BuildControlAuthorItemStyle(style As TableItemStyle)
         End Sub
 
-        Private Function __BuildControl__control38() As Telerik.Web.UI.GridTemplateColumn
+        Private Function __BuildControlAuthorColumn() As Telerik.Web.UI.GridTemplateColumn
             Dim column As New Telerik.Web.UI.GridTemplateColumn()
-            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control39), Nothing)
+            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlAuthorTemplate), Nothing)
             column.DataField = "Author"
             column.UniqueName = "Author"
             column.SortExpression = "Author"
@@ -481,36 +481,36 @@ Namespace ASP
             column.DataType = GetType(String)
             column.HeaderStyle.HorizontalAlign = HorizontalAlign.Center
             column.ItemStyle.HorizontalAlign = HorizontalAlign.Center
-            __BuildControl__control41(column.ItemStyle)
+            __BuildControlAuthorItemStyle(column.ItemStyle)
             Return column
         End Function
 
-        Private Function __BuildControl__control44() As DataBoundLiteralControl
+        Private Function __BuildControlUpdatedByLiteral() As DataBoundLiteralControl
             Dim lit As New DataBoundLiteralControl(1, 1)
             lit.TemplateControl = Me
-            AddHandler lit.DataBinding, AddressOf __DataBind__control44
+            AddHandler lit.DataBinding, AddressOf __DataBindUpdatedByLiteral
             Return lit
         End Function
 
-        Public Sub __DataBind__control44(sender As Object, e As EventArgs)
+        Public Sub __DataBindUpdatedByLiteral(sender As Object, e As EventArgs)
             Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
             target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("UpdatedBy")), CultureInfo.CurrentCulture))
         End Sub
 
-        Private Sub __BuildControl__control43(container As Control)
-            Dim lit As DataBoundLiteralControl = __BuildControl__control44()
+        Private Sub __BuildControlUpdatedByTemplate(container As Control)
+            Dim lit As DataBoundLiteralControl = __BuildControlUpdatedByLiteral()
             Dim parser As IParserAccessor = container
             parser.AddParsedSubObject(lit)
         End Sub
 
-        Private Sub __BuildControl__control45(style As TableItemStyle)
+        Private Sub __BuildControlUpdatedByItemStyle(style As TableItemStyle)
         End Sub
 
-        Private Function __BuildControl__control42() As Telerik.Web.UI.GridTemplateColumn
+        Private Function __BuildControlUpdatedByColumn() As Telerik.Web.UI.GridTemplateColumn
             Dim column As New Telerik.Web.UI.GridTemplateColumn()
-            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control43), Nothing)
+            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlUpdatedByTemplate), Nothing)
             column.DataField = "UpdatedBy"
             column.UniqueName = "UpdatedBy"
             column.SortExpression = "UpdatedBy"
@@ -518,11 +518,11 @@ Namespace ASP
             column.DataType = GetType(String)
             column.HeaderStyle.HorizontalAlign = HorizontalAlign.Center
             column.ItemStyle.HorizontalAlign = HorizontalAlign.Center
-            __BuildControl__control45(column.ItemStyle)
+            __BuildControlUpdatedByItemStyle(column.ItemStyle)
             Return column
         End Function
 
-        Private Function __BuildControl__control46() As Telerik.Web.UI.GridDateTimeColumn
+        Private Function __BuildControlLastUpdatedColumn() As Telerik.Web.UI.GridDateTimeColumn
             Dim column As New Telerik.Web.UI.GridDateTimeColumn()
             column.DataField = "LastUpdated"
             column.HeaderText = "Last Updated"
@@ -539,32 +539,32 @@ Namespace ASP
             Return column
         End Function
 
-        Private Function __BuildControl__control49() As DataBoundLiteralControl
+        Private Function __BuildControlUsageCountLiteral() As DataBoundLiteralControl
             Dim lit As New DataBoundLiteralControl(1, 1)
             lit.TemplateControl = Me
-            AddHandler lit.DataBinding, AddressOf __DataBind__control49
+            AddHandler lit.DataBinding, AddressOf __DataBindUsageCountLiteral
             Return lit
         End Function
 
-        Public Sub __DataBind__control49(sender As Object, e As EventArgs)
+        Public Sub __DataBindUsageCountLiteral(sender As Object, e As EventArgs)
             Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
             target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("UsageCount")), CultureInfo.CurrentCulture))
         End Sub
 
-        Private Sub __BuildControl__control48(container As Control)
-            Dim lit As DataBoundLiteralControl = __BuildControl__control49()
+        Private Sub __BuildControlUsageCountTemplate(container As Control)
+            Dim lit As DataBoundLiteralControl = __BuildControlUsageCountLiteral()
             Dim parser As IParserAccessor = container
             parser.AddParsedSubObject(lit)
         End Sub
 
-        Private Sub __BuildControl__control50(style As TableItemStyle)
+        Private Sub __BuildControlUsageCountItemStyle(style As TableItemStyle)
         End Sub
 
-        Private Function __BuildControl__control47() As Telerik.Web.UI.GridTemplateColumn
+        Private Function __BuildControlUsageCountColumn() As Telerik.Web.UI.GridTemplateColumn
             Dim column As New Telerik.Web.UI.GridTemplateColumn()
-            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control48), Nothing)
+            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlUsageCountTemplate), Nothing)
             column.DataField = "UsageCount"
             column.UniqueName = "UsageCount"
             column.SortExpression = "UsageCount"
@@ -574,41 +574,41 @@ Namespace ASP
             column.ItemStyle.Width = New Unit(140.0, UnitType.Pixel)
             column.HeaderStyle.HorizontalAlign = HorizontalAlign.Center
             column.ItemStyle.HorizontalAlign = HorizontalAlign.Center
-            __BuildControl__control50(column.ItemStyle)
+            __BuildControlUsageCountItemStyle(column.ItemStyle)
             Return column
         End Function
 
-        Private Function __BuildControl__control53() As Image
+        Private Function __BuildControlEnabledImage() As Image
             Dim img As New Image()
             img.TemplateControl = Me
             img.ApplyStyleSheetSkin(Me)
             img.ID = "EnabledImage"
             img.BorderWidth = New Unit(0.0, UnitType.Pixel)
             CType(img, IAttributeAccessor).SetAttribute("Style", "vertical-align: middle;")
-            AddHandler img.DataBinding, AddressOf __DataBinding__control53
+            AddHandler img.DataBinding, AddressOf __DataBindingEnabledImage
             Return img
         End Function
 
-        Public Sub __DataBinding__control53(sender As Object, e As EventArgs)
+        Public Sub __DataBindingEnabledImage(sender As Object, e As EventArgs)
             Dim container As Telerik.Web.UI.GridItem
             Dim target As Image = CType(sender, Image)
             container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
             target.ImageUrl = Convert.ToString(IIf(DataBinder.Eval(container.DataItem, "Inbuilt") = "True", "/images/yes.png", "/images/no.png"), CultureInfo.CurrentCulture)
         End Sub
 
-        Private Sub __BuildControl__control52(container As Control)
-            Dim img As Image = __BuildControl__control53()
+        Private Sub __BuildControlInbuiltTemplate(container As Control)
+            Dim img As Image = __BuildControlEnabledImage()
             Dim parser As IParserAccessor = container
             parser.AddParsedSubObject(img)
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        "))
         End Sub
 
-        Private Sub __BuildControl__control54(style As TableItemStyle)
+        Private Sub __BuildControlInbuiltItemStyle(style As TableItemStyle)
         End Sub
 
-        Private Function __BuildControl__control51() As Telerik.Web.UI.GridTemplateColumn
+        Private Function __BuildControlInbuiltColumn() As Telerik.Web.UI.GridTemplateColumn
             Dim column As New Telerik.Web.UI.GridTemplateColumn()
-            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control52), Nothing)
+            column.ItemTemplate = New CompiledBindableTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControlInbuiltTemplate), Nothing)
             column.DataField = "Inbuilt"
             column.UniqueName = "Inbuilt"
             column.SortExpression = "Inbuilt"
@@ -618,32 +618,32 @@ Namespace ASP
             column.ItemStyle.Width = New Unit(110.0, UnitType.Pixel)
             column.HeaderStyle.HorizontalAlign = HorizontalAlign.Center
             column.ItemStyle.HorizontalAlign = HorizontalAlign.Center
-            __BuildControl__control54(column.ItemStyle)
+            __BuildControlInbuiltItemStyle(column.ItemStyle)
             Return column
         End Function
 
-        Private Sub __BuildControl__control14(columns As Telerik.Web.UI.GridColumnCollection)
-            Dim actionsColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControl__control15()
+        Private Sub __BuildControlColumns(columns As Telerik.Web.UI.GridColumnCollection)
+            Dim actionsColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControlActionsColumn()
             columns.Add(actionsColumn)
-            Dim idColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControl__control25()
+            Dim idColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControlScriptIDColumn()
             columns.Add(idColumn)
-            Dim nameColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControl__control29()
+            Dim nameColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControlScriptNameColumn()
             columns.Add(nameColumn)
-            Dim descriptionColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControl__control34()
+            Dim descriptionColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControlDescriptionColumn()
             columns.Add(descriptionColumn)
-            Dim authorColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControl__control38()
+            Dim authorColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControlAuthorColumn()
             columns.Add(authorColumn)
-            Dim updatedByColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControl__control42()
+            Dim updatedByColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControlUpdatedByColumn()
             columns.Add(updatedByColumn)
-            Dim lastUpdatedColumn As Telerik.Web.UI.GridDateTimeColumn = __BuildControl__control46()
+            Dim lastUpdatedColumn As Telerik.Web.UI.GridDateTimeColumn = __BuildControlLastUpdatedColumn()
             columns.Add(lastUpdatedColumn)
-            Dim usageColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControl__control47()
+            Dim usageColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControlUsageCountColumn()
             columns.Add(usageColumn)
-            Dim inbuiltColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControl__control51()
+            Dim inbuiltColumn As Telerik.Web.UI.GridTemplateColumn = __BuildControlInbuiltColumn()
             columns.Add(inbuiltColumn)
         End Sub
 
-        Private Sub __BuildControl__control13(tableView As Telerik.Web.UI.GridTableView)
+        Private Sub __BuildControlMasterTableView(tableView As Telerik.Web.UI.GridTableView)
             Dim keyNames(2) As String
             keyNames(0) = "ScriptID"
             keyNames(1) = "ScriptName"
@@ -656,18 +656,18 @@ Namespace ASP
             tableView.ClientDataKeyNames = keyNames
             tableView.AllowFilteringByColumn = False
             tableView.PagerStyle.Mode = Telerik.Web.UI.GridPagerMode.Advanced
-            __BuildControl__control14(tableView.Columns)
+            __BuildControlColumns(tableView.Columns)
         End Sub
 
-        Private Sub __BuildControl__control55(settings As Telerik.Web.UI.GridGroupingSettings)
+        Private Sub __BuildControlGroupingSettings(settings As Telerik.Web.UI.GridGroupingSettings)
             settings.CaseSensitive = False
         End Sub
 
-        Private Sub __BuildControl__control57(selecting As Telerik.Web.UI.GridSelecting)
+        Private Sub __BuildControlSelecting(selecting As Telerik.Web.UI.GridSelecting)
             selecting.AllowRowSelect = False
         End Sub
 
-        Private Sub __BuildControl__control58(resizing As Telerik.Web.UI.GridResizing)
+        Private Sub __BuildControlResizing(resizing As Telerik.Web.UI.GridResizing)
             resizing.AllowResizeToFit = True
             resizing.AllowColumnResize = True
             resizing.AllowRowResize = False
@@ -676,24 +676,24 @@ Namespace ASP
             resizing.EnableRealTimeResize = False
         End Sub
 
-        Private Sub __BuildControl__control56(settings As Telerik.Web.UI.GridClientSettings)
+        Private Sub __BuildControlClientSettings(settings As Telerik.Web.UI.GridClientSettings)
             settings.AllowColumnsReorder = True
             settings.ReorderColumnsOnClient = False
             settings.ColumnsReorderMethod = Telerik.Web.UI.GridClientSettings.GridColumnsReorderMethod.Reorder
             settings.EnableRowHoverStyle = True
-            __BuildControl__control57(settings.Selecting)
-            __BuildControl__control58(settings.Resizing)
+            __BuildControlSelecting(settings.Selecting)
+            __BuildControlResizing(settings.Resizing)
         End Sub
 
-        Private Sub __BuildControl__control60(animation As Telerik.Web.UI.AnimationSettings)
+        Private Sub __BuildControlFilterMenuCollapseAnimation(animation As Telerik.Web.UI.AnimationSettings)
             animation.Type = Telerik.Web.UI.AnimationType.OutQuint
             animation.Duration = 200
         End Sub
 
-        Private Sub __BuildControl__control59(filterMenu As Telerik.Web.UI.GridFilterMenu)
+        Private Sub __BuildControlFilterMenu(filterMenu As Telerik.Web.UI.GridFilterMenu)
             filterMenu.Skin = "Metro"
             filterMenu.EnableTheming = True
-            __BuildControl__control60(filterMenu.CollapseAnimation)
+            __BuildControlFilterMenuCollapseAnimation(filterMenu.CollapseAnimation)
         End Sub
 
         Private Function __BuildControlRadGrid1() As Telerik.Web.UI.RadGrid
@@ -709,10 +709,10 @@ Namespace ASP
             grid.PageSize = 10
             grid.ShowStatusBar = True
             grid.EnableLinqExpressions = False
-            __BuildControl__control13(grid.MasterTableView)
-            __BuildControl__control55(grid.GroupingSettings)
-            __BuildControl__control56(grid.ClientSettings)
-            __BuildControl__control59(grid.FilterMenu)
+            __BuildControlMasterTableView(grid.MasterTableView)
+            __BuildControlGroupingSettings(grid.GroupingSettings)
+            __BuildControlClientSettings(grid.ClientSettings)
+            __BuildControlFilterMenu(grid.FilterMenu)
             Return grid
         End Function
 
@@ -765,7 +765,7 @@ Namespace ASP
             Return button
         End Function
 
-        Private Function __BuildControl__control62() As Telerik.Web.UI.RadComboBoxItem
+        Private Function __BuildControlGridActionsHeaderItem() As Telerik.Web.UI.RadComboBoxItem
             Dim item As New Telerik.Web.UI.RadComboBoxItem()
             item.ApplyStyleSheetSkin(Me)
             item.Text = "Grid Layout Actions..."
@@ -773,7 +773,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control63() As Telerik.Web.UI.RadComboBoxItem
+        Private Function __BuildControlSaveLayoutItem() As Telerik.Web.UI.RadComboBoxItem
             Dim item As New Telerik.Web.UI.RadComboBoxItem()
             item.ApplyStyleSheetSkin(Me)
             item.Text = "Save Grid Layout"
@@ -782,7 +782,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control64() As Telerik.Web.UI.RadComboBoxItem
+        Private Function __BuildControlReset10Item() As Telerik.Web.UI.RadComboBoxItem
             Dim item As New Telerik.Web.UI.RadComboBoxItem()
             item.ApplyStyleSheetSkin(Me)
             item.Text = "Reset to 10 Records"
@@ -791,7 +791,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control65() As Telerik.Web.UI.RadComboBoxItem
+        Private Function __BuildControlReset20Item() As Telerik.Web.UI.RadComboBoxItem
             Dim item As New Telerik.Web.UI.RadComboBoxItem()
             item.ApplyStyleSheetSkin(Me)
             item.Text = "Reset to 20 Records"
@@ -800,7 +800,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control66() As Telerik.Web.UI.RadComboBoxItem
+        Private Function __BuildControlReset30Item() As Telerik.Web.UI.RadComboBoxItem
             Dim item As New Telerik.Web.UI.RadComboBoxItem()
             item.ApplyStyleSheetSkin(Me)
             item.Text = "Reset to 30 Records"
@@ -809,7 +809,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control67() As Telerik.Web.UI.RadComboBoxItem
+        Private Function __BuildControlReset40Item() As Telerik.Web.UI.RadComboBoxItem
             Dim item As New Telerik.Web.UI.RadComboBoxItem()
             item.ApplyStyleSheetSkin(Me)
             item.Text = "Reset to 40 Records"
@@ -818,7 +818,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control68() As Telerik.Web.UI.RadComboBoxItem
+        Private Function __BuildControlReset50Item() As Telerik.Web.UI.RadComboBoxItem
             Dim item As New Telerik.Web.UI.RadComboBoxItem()
             item.ApplyStyleSheetSkin(Me)
             item.Text = "Reset to 50 Records"
@@ -827,7 +827,7 @@ Namespace ASP
             Return item
         End Function
 
-        Private Function __BuildControl__control69() As Telerik.Web.UI.RadComboBoxItem
+        Private Function __BuildControlResetAllItem() As Telerik.Web.UI.RadComboBoxItem
             Dim item As New Telerik.Web.UI.RadComboBoxItem()
             item.ApplyStyleSheetSkin(Me)
             item.Text = "Reset to All Records"
@@ -836,22 +836,22 @@ Namespace ASP
             Return item
         End Function
 
-        Private Sub __BuildControl__control61(items As Telerik.Web.UI.RadComboBoxItemCollection)
-            Dim headerItem As Telerik.Web.UI.RadComboBoxItem = __BuildControl__control62()
+        Private Sub __BuildControlGridActionsItems(items As Telerik.Web.UI.RadComboBoxItemCollection)
+            Dim headerItem As Telerik.Web.UI.RadComboBoxItem = __BuildControlGridActionsHeaderItem()
             items.Add(headerItem)
-            Dim saveItem As Telerik.Web.UI.RadComboBoxItem = __BuildControl__control63()
+            Dim saveItem As Telerik.Web.UI.RadComboBoxItem = __BuildControlSaveLayoutItem()
             items.Add(saveItem)
-            Dim item10 As Telerik.Web.UI.RadComboBoxItem = __BuildControl__control64()
+            Dim item10 As Telerik.Web.UI.RadComboBoxItem = __BuildControlReset10Item()
             items.Add(item10)
-            Dim item20 As Telerik.Web.UI.RadComboBoxItem = __BuildControl__control65()
+            Dim item20 As Telerik.Web.UI.RadComboBoxItem = __BuildControlReset20Item()
             items.Add(item20)
-            Dim item30 As Telerik.Web.UI.RadComboBoxItem = __BuildControl__control66()
+            Dim item30 As Telerik.Web.UI.RadComboBoxItem = __BuildControlReset30Item()
             items.Add(item30)
-            Dim item40 As Telerik.Web.UI.RadComboBoxItem = __BuildControl__control67()
+            Dim item40 As Telerik.Web.UI.RadComboBoxItem = __BuildControlReset40Item()
             items.Add(item40)
-            Dim item50 As Telerik.Web.UI.RadComboBoxItem = __BuildControl__control68()
+            Dim item50 As Telerik.Web.UI.RadComboBoxItem = __BuildControlReset50Item()
             items.Add(item50)
-            Dim itemAll As Telerik.Web.UI.RadComboBoxItem = __BuildControl__control69()
+            Dim itemAll As Telerik.Web.UI.RadComboBoxItem = __BuildControlResetAllItem()
             items.Add(itemAll)
         End Sub
 
@@ -864,7 +864,7 @@ Namespace ASP
             combo.Width = New Unit(160.0, UnitType.Pixel)
             combo.AutoPostBack = True
             combo.OnClientSelectedIndexChanging = "GridActionsIndexChanging"
-            __BuildControl__control61(combo.Items)
+            __BuildControlGridActionsItems(combo.Items)
             Return combo
         End Function
 
