@@ -309,9 +309,7 @@ Namespace ASP
         End Function
 
         Public Sub __DataBindScriptIDLiteral(sender As Object, e As EventArgs)
-            Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
             target.SetDataBoundString(0, Convert.ToString(Me.Eval("ScriptID"), CultureInfo.CurrentCulture))
         End Sub
 
@@ -361,10 +359,8 @@ Namespace ASP
         End Function
 
         Public Sub __DataBindScriptNameLiteral(sender As Object, e As EventArgs)
-            Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
-            target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("ScriptName")), CultureInfo.CurrentCulture))
+            target.SetDataBoundString(0, System.Web.HttpUtility.HtmlEncode(Me.Eval("ScriptName")))
         End Sub
 
         Private Function __BuildControlLinkButton1() As LinkButton
@@ -382,10 +378,8 @@ Namespace ASP
         End Function
 
         Public Sub __DataBindingLinkButton1(sender As Object, e As EventArgs)
-            Dim container As Telerik.Web.UI.GridItem
             Dim target As LinkButton = CType(sender, LinkButton)
-            container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
-            target.CommandArgument = Convert.ToString(String.Format("{0}¿{1}", Me.Eval("ScriptID"), Me.Eval("Inbuilt")), CultureInfo.CurrentCulture)
+            target.CommandArgument = String.Format("{0}¿{1}", Me.Eval("ScriptID"), Me.Eval("Inbuilt"))
         End Sub
 
         Private Sub __BuildControlScriptNameTemplate(container As Control)
@@ -421,10 +415,8 @@ Namespace ASP
         End Function
 
         Public Sub __DataBindDescriptionLiteral(sender As Object, e As EventArgs)
-            Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
-            target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("ScriptDescription")), CultureInfo.CurrentCulture))
+            target.SetDataBoundString(0, System.Web.HttpUtility.HtmlEncode(Me.Eval("ScriptDescription")))
         End Sub
 
         Private Sub __BuildControlDescriptionTemplate(container As Control)
@@ -456,10 +448,8 @@ Namespace ASP
         End Function
 
         Public Sub __DataBindAuthorLiteral(sender As Object, e As EventArgs)
-            Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
-            target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("Author")), CultureInfo.CurrentCulture))
+            target.SetDataBoundString(0, System.Web.HttpUtility.HtmlEncode(Me.Eval("Author")))
         End Sub
 
         Private Sub __BuildControlAuthorTemplate(container As Control)
@@ -493,10 +483,8 @@ Namespace ASP
         End Function
 
         Public Sub __DataBindUpdatedByLiteral(sender As Object, e As EventArgs)
-            Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
-            target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("UpdatedBy")), CultureInfo.CurrentCulture))
+            target.SetDataBoundString(0, System.Web.HttpUtility.HtmlEncode(Me.Eval("UpdatedBy")))
         End Sub
 
         Private Sub __BuildControlUpdatedByTemplate(container As Control)
@@ -547,10 +535,8 @@ Namespace ASP
         End Function
 
         Public Sub __DataBindUsageCountLiteral(sender As Object, e As EventArgs)
-            Dim container As Telerik.Web.UI.GridItem
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            container = CType(target.BindingContainer, Telerik.Web.UI.GridItem)
-            target.SetDataBoundString(0, Convert.ToString(System.Web.HttpUtility.HtmlEncode(Me.Eval("UsageCount")), CultureInfo.CurrentCulture))
+            target.SetDataBoundString(0, System.Web.HttpUtility.HtmlEncode(Me.Eval("UsageCount")))
         End Sub
 
         Private Sub __BuildControlUsageCountTemplate(container As Control)
